@@ -137,6 +137,78 @@ Module mFenlevelMenu
 
     End Sub
 
+    Public Sub DrawMenuItemXP(ByVal M As MenuItem, ByVal e As DrawItemEventArgs, ByVal Img As Image, Optional ByVal IsMenuBarItem As Boolean = False)
+
+        Dim sf As New System.Drawing.StringFormat
+        Dim Rct As Rectangle = e.Bounds
+        Dim SideBarWidth As Integer = 0
+        Dim IsSelected As Boolean = (e.State And DrawItemState.Selected) = DrawItemState.Selected
+        Dim IsDisabled As Boolean = Not M.Enabled OrElse (e.State And DrawItemState.Disabled) = DrawItemState.Disabled
+
+        ' A drop-down item has a side bar as wide as an item is high, where the image stands; a
+        ' menu bar item has none, as MeasureMenuItem gave it no room for one.
+        If Not IsMenuBarItem Then SideBarWidth = MenuItemHeight
+
+        Using BackBrush As New SolidBrush(BackgroundColor)
+            e.Graphics.FillRectangle(BackBrush, Rct)
+        End Using
+        Using SideBrush As New SolidBrush(SideBarColor)
+            e.Graphics.FillRectangle(SideBrush, Rct.Left, Rct.Top, SideBarWidth, Rct.Height)
+        End Using
+
+        If GetText(M) = "-" Then
+            Using SepPen As New Pen(SeparatorColor)
+                e.Graphics.DrawLine(SepPen, Rct.Left + SideBarWidth + 2, Rct.Top + Rct.Height \ 2, Rct.Right, Rct.Top + Rct.Height \ 2)
+            End Using
+            sf.Dispose()
+            Exit Sub
+        End If
+
+        If IsSelected And Not IsDisabled Then
+            Using SelBrush As New Drawing2D.LinearGradientBrush(Rct, SelectionLeftColor, SelectionRightColor, Drawing2D.LinearGradientMode.Horizontal)
+                e.Graphics.FillRectangle(SelBrush, Rct)
+            End Using
+            If ShowSelectionBorder Then
+                Using BorderPen As New Pen(SelectionBorderColor)
+                    e.Graphics.DrawRectangle(BorderPen, Rct.Left, Rct.Top, Rct.Width - 1, Rct.Height - 1)
+                End Using
+            End If
+        End If
+
+        If Not Img Is Nothing Then
+            Dim ImgPos As New Point(Rct.Left + (SideBarWidth - Img.Width) \ 2, Rct.Top + (Rct.Height - Img.Height) \ 2)
+            Dim DrawImg As Image
+            If IsDisabled Then
+                DrawImg = CreateDisabledImage(Img, DisableColor, BackgroundColor)
+            ElseIf IsSelected Then
+                DrawImg = CreateShadowedImage(Img, ShadowColor)
+            Else
+                DrawImg = CreateHazyImage(Img)
+            End If
+            e.Graphics.DrawImage(DrawImg, ImgPos)
+            DrawImg.Dispose()
+        End If
+
+        Dim TextClr As Color = TextColor
+        If IsDisabled Then
+            TextClr = DisableColor
+        ElseIf IsSelected Then
+            TextClr = SelectionTextColor
+        End If
+
+        ' The same font, hotkey prefix and tab stop as MeasureMenuItem, so the text fits the
+        ' measured width.
+        sf.HotkeyPrefix = Drawing.Text.HotkeyPrefix.Show
+        sf.SetTabStops(60, New Single() {0})
+        sf.LineAlignment = StringAlignment.Center
+        Using TextBrush As New SolidBrush(TextClr)
+            e.Graphics.DrawString(GetText(M), MenuFont, TextBrush, New RectangleF(Rct.Left + SideBarWidth + 2, Rct.Top, Rct.Width - SideBarWidth - 2, Rct.Height), sf)
+        End Using
+
+        sf.Dispose()
+
+    End Sub
+
     Public Function Draw1PixelBorder(ByRef img As Image) As Image
         If img Is Nothing Then Return img
 
