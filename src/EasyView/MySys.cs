@@ -52,7 +52,10 @@ namespace EasyView
                 using (NpgsqlCommand wCmd = new NpgsqlCommand("SELECT BATCH_INFO FROM TASK_BATCH WHERE " + strWhere + " ORDER BY BATCH_INFO", wConn))
                 {
                     wCmd.Parameters.AddWithValue("key", strKey);
-                    wCmd.Parameters.AddWithValue("reviewer", strReviewer);
+                    if (strReviewer != null)
+                    {
+                        wCmd.Parameters.AddWithValue("reviewer", strReviewer);
+                    }
                     DataSet wDs = new DataSet();
                     new NpgsqlDataAdapter(wCmd).Fill(wDs);
                     return wDs;
@@ -70,7 +73,7 @@ namespace EasyView
         /// </summary>
         public static DataSet GetTaskList(string strKey)
         {
-            return QueryTasks("left(BATCH_INFO, length(@key)) = @key", strKey, "");
+            return QueryTasks("left(BATCH_INFO, length(@key)) = @key", strKey, null);
         }
 
         /// <summary>

@@ -139,7 +139,6 @@ Module mFenlevelMenu
 
     Public Sub DrawMenuItemXP(ByVal M As MenuItem, ByVal e As DrawItemEventArgs, ByVal Img As Image, Optional ByVal IsMenuBarItem As Boolean = False)
 
-        Dim sf As New System.Drawing.StringFormat
         Dim Rct As Rectangle = e.Bounds
         Dim SideBarWidth As Integer = 0
         Dim IsSelected As Boolean = (e.State And DrawItemState.Selected) = DrawItemState.Selected
@@ -160,7 +159,6 @@ Module mFenlevelMenu
             Using SepPen As New Pen(SeparatorColor)
                 e.Graphics.DrawLine(SepPen, Rct.Left + SideBarWidth + 2, Rct.Top + Rct.Height \ 2, Rct.Right, Rct.Top + Rct.Height \ 2)
             End Using
-            sf.Dispose()
             Exit Sub
         End If
 
@@ -198,14 +196,12 @@ Module mFenlevelMenu
 
         ' The same font, hotkey prefix and tab stop as MeasureMenuItem, so the text fits the
         ' measured width.
-        sf.HotkeyPrefix = Drawing.Text.HotkeyPrefix.Show
-        sf.SetTabStops(60, New Single() {0})
-        sf.LineAlignment = StringAlignment.Center
-        Using TextBrush As New SolidBrush(TextClr)
+        Using sf As New System.Drawing.StringFormat, TextBrush As New SolidBrush(TextClr)
+            sf.HotkeyPrefix = Drawing.Text.HotkeyPrefix.Show
+            sf.SetTabStops(60, New Single() {0})
+            sf.LineAlignment = StringAlignment.Center
             e.Graphics.DrawString(GetText(M), MenuFont, TextBrush, New RectangleF(Rct.Left + SideBarWidth + 2, Rct.Top, Rct.Width - SideBarWidth - 2, Rct.Height), sf)
         End Using
-
-        sf.Dispose()
 
     End Sub
 
