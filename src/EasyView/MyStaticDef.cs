@@ -736,8 +736,8 @@ namespace EasyView
             catch (Exception ex)
             {
                 MySys.WriteLog("DisplayImageViewerFromFile", ex);
-                // A file that exists but cannot be shown is reported as PingFailed, the same as an
-                // unreachable server.
+                // A file that exists but cannot be shown is reported as FileNoFound, as the
+                // summary says; PingFailed only when the file is missing and the server is down.
                 if (!File.Exists(FileFullPath))
                 {
                     if (!MySys.PingOK())
@@ -748,7 +748,7 @@ namespace EasyView
                 }
                 else
                 {
-                    return MyDef.ImageServerStatus.PingFailed;
+                    return MyDef.ImageServerStatus.FileNoFound;
                 }
             }
         }

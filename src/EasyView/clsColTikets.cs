@@ -217,8 +217,8 @@ namespace EasyView
                     foreach (clsSon son in InnerList)
                     {
                         // Only a son whose CHALK_FLAG is "1" matches, so an entry with the same
-                        // POST_NO but another flag gives null here. The setter below does not
-                        // check the flag.
+                        // POST_NO but another flag gives null here. The setter below checks the
+                        // same flag.
                         if (son["POST_NO"] == key && son["CHALK_FLAG"]=="1")
                         {
                             return son;
@@ -238,11 +238,12 @@ namespace EasyView
                 {
                     for (int i = 0; i < InnerList.Count; i++)
                     {
-                        // Replaces every entry with this POST_NO, not just the first, and ignores
-                        // CHALK_FLAG. With duplicates, all of them become the same object.
-                        if (((clsSon)InnerList[i])["POST_NO"] == key)
+                        // Replaces the entry the getter returns: the first with this POST_NO and
+                        // CHALK_FLAG "1".
+                        if (((clsSon)InnerList[i])["POST_NO"] == key && ((clsSon)InnerList[i])["CHALK_FLAG"] == "1")
                         {
                             InnerList[i] = value;
+                            return;
                         }
                     }
                 }

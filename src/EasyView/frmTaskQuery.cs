@@ -435,7 +435,8 @@ namespace EasyView
         }
         /// <summary>
         /// Uses MySys.CurrentTask, which is shared with the rest of the program. If the image path
-        /// lookup fails, NewBatchGetted stays false and the current task is left untouched.
+        /// lookup fails, NewBatchGetted stays false and the current task is left untouched; if
+        /// building the task throws, the error is logged and NewBatchGetted is false again.
         /// </summary>
         public static void InitNewBatch(string strBatchInfo)
         {
@@ -446,8 +447,8 @@ namespace EasyView
                     MessageBox.Show("获取批次影像路径失败！");
                     return;
                 }
-                // The flag is set before the task is built, so an exception below still leaves
-                // NewBatchGetted true while CurrentTask may be only partly set.
+                // The flag is set before the task is built; an exception below clears it again,
+                // so callers never use a partly set CurrentTask.
                 NewBatchGetted = true;
                 MySys.CurrentTask = null;
 
@@ -457,8 +458,10 @@ namespace EasyView
                 // Must run after BatchInfo and Employee are set on the new task.
                 MySys.GetIndex();//初始化屏幕字段
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                NewBatchGetted = false;
+                MySys.WriteLog("InitNewBatch", ex);
             }
         }
 
