@@ -23,6 +23,7 @@ Public Class EasyPdmView
     '-------------------------------------------------------------------------------
     Public Sub Init(ByVal FilePath As String, ByVal FileName As String, ByVal ViewObj As Object)
 
+        Dim LoadError As Exception = Nothing
         S_FilePath = FilePath
         S_FileName = FileName
 
@@ -52,12 +53,14 @@ Public Class EasyPdmView
             S_ViewObject.Init(S_FilePath & "\" & S_FileName)
 
         Catch ex As Exception
+            LoadError = ex
         End Try
 
-        ' Remarks are read even if loading the file failed, because that failure is swallowed
-        ' above.
+        ' Remarks are read even if loading the file failed; that failure is thrown to the caller
+        ' once the control is set up.
         ReadRemark()
         SetXPMenu(True)
+        If Not LoadError Is Nothing Then Throw LoadError
     End Sub
 
     Private Sub SetXPMenu(ByVal IsShowXPMenu As Boolean)
@@ -88,6 +91,8 @@ Public Class EasyPdmView
         Dim RemarkList As New Collection
         Dim RemarkSortList As SortedList
 
+        ' A second Init shows another file, so the previous file's rows go first.
+        Me.lvw_Remark.Items.Clear()
         RemarkSortList = Me.S_ViewObject.LoadRemark()
         If RemarkSortList Is Nothing Then Exit Sub
 
@@ -172,6 +177,8 @@ Public Class EasyPdmView
         itm.Text = CStr(Me.lvw_Remark.Items.Count + 1)
 
         subitm.Text = InputBox("请输入新的备注", "EasyPdm")
+        ' An empty result, which is also what Cancel returns, adds nothing.
+        If subitm.Text.Length = 0 Then Exit Sub
 
         itm.SubItems.Add(subitm)
         Me.lvw_Remark.Items.Add(itm)
@@ -211,6 +218,9 @@ Public Class EasyPdmView
             j = Me.lvw_Remark.SelectedItems.Item(0).Index
 
             Me.lvw_Remark.SelectedItems.Item(0).Remove()
+        Else
+            ' With no row selected nothing is deleted or renumbered.
+            Exit Sub
         End If
 
         For i = 1 To Me.lvw_Remark.Items.Count

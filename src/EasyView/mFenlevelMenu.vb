@@ -211,10 +211,10 @@ Module mFenlevelMenu
         Dim ReturnImg As New Bitmap(img.Width + 2, img.Height + 2)
         Dim origImg As New Bitmap(img)
 
-        ' Copies only the top-left 16 by 16 pixels, so img must be at least that size. The result
-        ' is two pixels larger, and its one-pixel frame is left as the new bitmap created it.
-        For x As Integer = 0 To 15
-            For y As Integer = 0 To 15
+        ' Copies every pixel of img. The result is two pixels larger, and its one-pixel frame is
+        ' left as the new bitmap created it.
+        For x As Integer = 0 To origImg.Width - 1
+            For y As Integer = 0 To origImg.Height - 1
                 ReturnImg.SetPixel(x + 1, y + 1, origImg.GetPixel(x, y))
             Next
         Next

@@ -64,6 +64,10 @@ Public Class EasyPdmViewTests
         Assert.Equal("remark 1", Viewer.Saved("1"))
         Assert.Equal("remark 3", Viewer.Saved("2"))
         Assert.Equal("2", View.lvw_Remark.Items(1).Text)
+        ' With no row selected, Delete renumbers nothing.
+        View.MenuItem_Del.PerformClick()
+        Assert.Equal(2, View.lvw_Remark.Items.Count)
+        Assert.Equal("2", View.lvw_Remark.Items(1).Text)
         View.FindForm().Dispose()
     End Sub
 
