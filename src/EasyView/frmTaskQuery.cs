@@ -31,38 +31,38 @@ namespace EasyView
             this.btnCancel = new System.Windows.Forms.Button();
             this.btnOk = new System.Windows.Forms.Button();
             this.txtEm = new System.Windows.Forms.TextBox();
-            this.txtPoint = new System.Windows.Forms.TextBox();
+            this.txtBranch = new System.Windows.Forms.TextBox();
             this.txtDate = new System.Windows.Forms.TextBox();
-            this.txtDistinct = new System.Windows.Forms.TextBox();
+            this.txtDistrict = new System.Windows.Forms.TextBox();
             this.lblEm = new System.Windows.Forms.Label();
-            this.lblPoint = new System.Windows.Forms.Label();
             this.lblBranch = new System.Windows.Forms.Label();
-            this.lblDistinct = new System.Windows.Forms.Label();
+            this.lblDate = new System.Windows.Forms.Label();
+            this.lblDistrict = new System.Windows.Forms.Label();
             this.cohBatchInfo = new System.Windows.Forms.ColumnHeader();
             this.lvAllTask = new System.Windows.Forms.ListView();
             this.CohWNo = new System.Windows.Forms.ColumnHeader();
             this.grbAll = new System.Windows.Forms.GroupBox();
-            this.txtMK = new System.Windows.Forms.TextBox();
-            this.label1 = new System.Windows.Forms.Label();
+            this.txtReviewer = new System.Windows.Forms.TextBox();
+            this.lblReviewer = new System.Windows.Forms.Label();
             this.grbIn.SuspendLayout();
             this.grbAll.SuspendLayout();
             this.SuspendLayout();
             // 
             // grbIn
             // 
-            this.grbIn.Controls.Add(this.txtMK);
-            this.grbIn.Controls.Add(this.label1);
+            this.grbIn.Controls.Add(this.txtReviewer);
+            this.grbIn.Controls.Add(this.lblReviewer);
             this.grbIn.Controls.Add(this.lblTip);
             this.grbIn.Controls.Add(this.btnCancel);
             this.grbIn.Controls.Add(this.btnOk);
             this.grbIn.Controls.Add(this.txtEm);
-            this.grbIn.Controls.Add(this.txtPoint);
+            this.grbIn.Controls.Add(this.txtBranch);
             this.grbIn.Controls.Add(this.txtDate);
-            this.grbIn.Controls.Add(this.txtDistinct);
+            this.grbIn.Controls.Add(this.txtDistrict);
             this.grbIn.Controls.Add(this.lblEm);
-            this.grbIn.Controls.Add(this.lblPoint);
             this.grbIn.Controls.Add(this.lblBranch);
-            this.grbIn.Controls.Add(this.lblDistinct);
+            this.grbIn.Controls.Add(this.lblDate);
+            this.grbIn.Controls.Add(this.lblDistrict);
             this.grbIn.Location = new System.Drawing.Point(3, 2);
             this.grbIn.Name = "grbIn";
             this.grbIn.Size = new System.Drawing.Size(175, 298);
@@ -104,16 +104,16 @@ namespace EasyView
             this.txtEm.Name = "txtEm";
             this.txtEm.Size = new System.Drawing.Size(93, 21);
             this.txtEm.TabIndex = 7;
-            this.txtEm.KeyDown += new System.Windows.Forms.KeyEventHandler(this.txtDistinct_KeyDown);
+            this.txtEm.KeyDown += new System.Windows.Forms.KeyEventHandler(this.txtDistrict_KeyDown);
             // 
-            // txtPoint
+            // txtBranch
             // 
-            this.txtPoint.Location = new System.Drawing.Point(70, 92);
-            this.txtPoint.Name = "txtPoint";
-            this.txtPoint.Size = new System.Drawing.Size(93, 21);
-            this.txtPoint.TabIndex = 6;
-            this.txtPoint.Text = "2363";
-            this.txtPoint.KeyDown += new System.Windows.Forms.KeyEventHandler(this.txtDistinct_KeyDown);
+            this.txtBranch.Location = new System.Drawing.Point(70, 92);
+            this.txtBranch.Name = "txtBranch";
+            this.txtBranch.Size = new System.Drawing.Size(93, 21);
+            this.txtBranch.TabIndex = 6;
+            this.txtBranch.Text = "2363";
+            this.txtBranch.KeyDown += new System.Windows.Forms.KeyEventHandler(this.txtDistrict_KeyDown);
             // 
             // txtDate
             // 
@@ -122,16 +122,16 @@ namespace EasyView
             this.txtDate.Size = new System.Drawing.Size(93, 21);
             this.txtDate.TabIndex = 5;
             this.txtDate.Text = "20061220";
-            this.txtDate.KeyDown += new System.Windows.Forms.KeyEventHandler(this.txtDistinct_KeyDown);
+            this.txtDate.KeyDown += new System.Windows.Forms.KeyEventHandler(this.txtDistrict_KeyDown);
             // 
-            // txtDistinct
+            // txtDistrict
             // 
-            this.txtDistinct.Location = new System.Drawing.Point(71, 22);
-            this.txtDistinct.Name = "txtDistinct";
-            this.txtDistinct.Size = new System.Drawing.Size(93, 21);
-            this.txtDistinct.TabIndex = 4;
-            this.txtDistinct.Text = "3202";
-            this.txtDistinct.KeyDown += new System.Windows.Forms.KeyEventHandler(this.txtDistinct_KeyDown);
+            this.txtDistrict.Location = new System.Drawing.Point(71, 22);
+            this.txtDistrict.Name = "txtDistrict";
+            this.txtDistrict.Size = new System.Drawing.Size(93, 21);
+            this.txtDistrict.TabIndex = 4;
+            this.txtDistrict.Text = "3202";
+            this.txtDistrict.KeyDown += new System.Windows.Forms.KeyEventHandler(this.txtDistrict_KeyDown);
             // 
             // lblEm
             // 
@@ -142,32 +142,32 @@ namespace EasyView
             this.lblEm.TabIndex = 3;
             this.lblEm.Text = "柜员号：";
             // 
-            // lblPoint
-            // 
-            this.lblPoint.AutoSize = true;
-            this.lblPoint.Location = new System.Drawing.Point(11, 95);
-            this.lblPoint.Name = "lblPoint";
-            this.lblPoint.Size = new System.Drawing.Size(53, 12);
-            this.lblPoint.TabIndex = 2;
-            this.lblPoint.Text = "网点号：";
-            // 
             // lblBranch
             // 
             this.lblBranch.AutoSize = true;
-            this.lblBranch.Location = new System.Drawing.Point(11, 60);
+            this.lblBranch.Location = new System.Drawing.Point(11, 95);
             this.lblBranch.Name = "lblBranch";
-            this.lblBranch.Size = new System.Drawing.Size(65, 12);
-            this.lblBranch.TabIndex = 1;
-            this.lblBranch.Text = "工作日期：";
+            this.lblBranch.Size = new System.Drawing.Size(53, 12);
+            this.lblBranch.TabIndex = 2;
+            this.lblBranch.Text = "网点号：";
             // 
-            // lblDistinct
+            // lblDate
             // 
-            this.lblDistinct.AutoSize = true;
-            this.lblDistinct.Location = new System.Drawing.Point(11, 25);
-            this.lblDistinct.Name = "lblDistinct";
-            this.lblDistinct.Size = new System.Drawing.Size(53, 12);
-            this.lblDistinct.TabIndex = 0;
-            this.lblDistinct.Text = "地区号：";
+            this.lblDate.AutoSize = true;
+            this.lblDate.Location = new System.Drawing.Point(11, 60);
+            this.lblDate.Name = "lblDate";
+            this.lblDate.Size = new System.Drawing.Size(65, 12);
+            this.lblDate.TabIndex = 1;
+            this.lblDate.Text = "工作日期：";
+            // 
+            // lblDistrict
+            // 
+            this.lblDistrict.AutoSize = true;
+            this.lblDistrict.Location = new System.Drawing.Point(11, 25);
+            this.lblDistrict.Name = "lblDistrict";
+            this.lblDistrict.Size = new System.Drawing.Size(53, 12);
+            this.lblDistrict.TabIndex = 0;
+            this.lblDistrict.Text = "地区号：";
             // 
             // cohBatchInfo
             // 
@@ -204,21 +204,21 @@ namespace EasyView
             this.grbAll.TabStop = false;
             this.grbAll.Text = "查询结果";
             // 
-            // txtMK
+            // txtReviewer
             // 
-            this.txtMK.Location = new System.Drawing.Point(70, 166);
-            this.txtMK.Name = "txtMK";
-            this.txtMK.Size = new System.Drawing.Size(93, 21);
-            this.txtMK.TabIndex = 12;
+            this.txtReviewer.Location = new System.Drawing.Point(70, 166);
+            this.txtReviewer.Name = "txtReviewer";
+            this.txtReviewer.Size = new System.Drawing.Size(93, 21);
+            this.txtReviewer.TabIndex = 12;
             // 
-            // label1
+            // lblReviewer
             // 
-            this.label1.AutoSize = true;
-            this.label1.Location = new System.Drawing.Point(11, 166);
-            this.label1.Name = "label1";
-            this.label1.Size = new System.Drawing.Size(53, 12);
-            this.label1.TabIndex = 11;
-            this.label1.Text = "复核员：";
+            this.lblReviewer.AutoSize = true;
+            this.lblReviewer.Location = new System.Drawing.Point(11, 166);
+            this.lblReviewer.Name = "lblReviewer";
+            this.lblReviewer.Size = new System.Drawing.Size(53, 12);
+            this.lblReviewer.TabIndex = 11;
+            this.lblReviewer.Text = "复核员：";
             // 
             // frmTaskQuery
             // 
@@ -259,19 +259,19 @@ namespace EasyView
         internal System.Windows.Forms.Button btnCancel;
         internal System.Windows.Forms.Button btnOk;
         internal System.Windows.Forms.TextBox txtEm;
-        internal System.Windows.Forms.TextBox txtPoint;
+        internal System.Windows.Forms.TextBox txtBranch;
         internal System.Windows.Forms.TextBox txtDate;
-        internal System.Windows.Forms.TextBox txtDistinct;
+        internal System.Windows.Forms.TextBox txtDistrict;
         internal System.Windows.Forms.Label lblEm;
-        internal System.Windows.Forms.Label lblPoint;
         internal System.Windows.Forms.Label lblBranch;
-        internal System.Windows.Forms.Label lblDistinct;
+        internal System.Windows.Forms.Label lblDate;
+        internal System.Windows.Forms.Label lblDistrict;
         internal System.Windows.Forms.ColumnHeader cohBatchInfo;
         internal System.Windows.Forms.ListView lvAllTask;
         internal System.Windows.Forms.ColumnHeader CohWNo;
         internal System.Windows.Forms.GroupBox grbAll;
-        internal System.Windows.Forms.TextBox txtMK;
-        internal System.Windows.Forms.Label label1;
+        internal System.Windows.Forms.TextBox txtReviewer;
+        internal System.Windows.Forms.Label lblReviewer;
 
         /// <summary>
         /// 构造函数
@@ -291,7 +291,7 @@ namespace EasyView
             this.Close();
         }
 
-        private void txtDistinct_KeyDown(object sender, KeyEventArgs e)
+        private void txtDistrict_KeyDown(object sender, KeyEventArgs e)
         {
             if (e.KeyCode == Keys.Enter)
             {
@@ -308,19 +308,19 @@ namespace EasyView
             // Two query modes: without a reviewer, date, district and branch are all required and
             // the key is "date/district/branch[/teller]"; with a reviewer every field is optional.
             DataSet wDs = new DataSet();
-            if (txtMK.Text == "")
+            if (txtReviewer.Text == "")
             {
                 if (this.txtDate.Text == "")
                 {
                     MessageBox.Show("必须输入日期进行查询!");
                     return;
                 }
-                if (this.txtDistinct.Text == "")
+                if (this.txtDistrict.Text == "")
                 {
                     MessageBox.Show("必须输入地区号进行查询!");
                     return;
                 }
-                if (this.txtPoint.Text == "")
+                if (this.txtBranch.Text == "")
                 {
                     MessageBox.Show("必须输入网点号进行查询!");
                     return;
@@ -328,11 +328,11 @@ namespace EasyView
                 string wstr = "";
                 if (this.txtEm.Text == "")
                 {
-                    wstr = this.txtDate.Text + "/" + this.txtDistinct.Text + "/" + this.txtPoint.Text;
+                    wstr = this.txtDate.Text + "/" + this.txtDistrict.Text + "/" + this.txtBranch.Text;
                 }
                 else
                 {
-                    wstr = this.txtDate.Text + "/" + this.txtDistinct.Text + "/" + this.txtPoint.Text + "/" + this.txtEm.Text;
+                    wstr = this.txtDate.Text + "/" + this.txtDistrict.Text + "/" + this.txtBranch.Text + "/" + this.txtEm.Text;
                 }
                 wDs = MySys.GetTaskList(wstr);
             }
@@ -346,19 +346,19 @@ namespace EasyView
                 {
                     wstr1 = this.txtDate.Text;
                 }
-                if (this.txtDistinct.Text != "")
+                if (this.txtDistrict.Text != "")
                 {
-                    wstr1 = wstr1 + "/" + this.txtDistinct.Text;
+                    wstr1 = wstr1 + "/" + this.txtDistrict.Text;
                 }
-                if (this.txtPoint.Text != "")
+                if (this.txtBranch.Text != "")
                 {
-                    wstr1 = wstr1 + "/" + this.txtPoint.Text;
+                    wstr1 = wstr1 + "/" + this.txtBranch.Text;
                 }
                 if (this.txtEm.Text != "")
                 {
                     wstr1 = wstr1 + "/" + this.txtEm.Text;
                 }
-                wDs = MySys.GetTaskList(wstr1, this.txtMK.Text);
+                wDs = MySys.GetTaskList(wstr1, this.txtReviewer.Text);
             }
 
             // The list is cleared before the result is checked, so a failed or empty query leaves

@@ -73,10 +73,10 @@ public class DatabaseTests : IDisposable
         frmTaskQuery frm = new frmTaskQuery();
         frm.Show();
         frm.txtDate.Text = date;
-        frm.txtDistinct.Text = district;
-        frm.txtPoint.Text = branch;
+        frm.txtDistrict.Text = district;
+        frm.txtBranch.Text = branch;
         frm.txtEm.Text = "";
-        frm.txtMK.Text = reviewer;
+        frm.txtReviewer.Text = reviewer;
         frm.btnOk.PerformClick();
         return frm;
     }
@@ -191,8 +191,8 @@ public class DatabaseTests : IDisposable
                     {
                         timer.Stop();
                         query.txtDate.Text = "20991231";
-                        query.txtDistinct.Text = "9901";
-                        query.txtPoint.Text = "8801";
+                        query.txtDistrict.Text = "9901";
+                        query.txtBranch.Text = "8801";
                         query.btnOk.PerformClick();
                         query.lvAllTask.Items[0].Selected = true;
                         Raise(query.lvAllTask, "OnMouseDoubleClick", new MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0));
