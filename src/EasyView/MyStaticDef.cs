@@ -264,7 +264,6 @@ namespace EasyView
             try
             {
                 ArrayList keyList = new ArrayList();
-                keyList.Clear();
                 keyList.AddRange(Dictionary.Keys);
                 return keyList;
             }
@@ -779,11 +778,7 @@ namespace EasyView
             {
                 // Each step divides the scale by 1.25, so two steps give 0.64; ImgZoomIn
                 // multiplies by the same factor, so a step in and a step out return to the start.
-                double sx = picMan.ScaleSize.Width / 1.25;
-                float s = (float)sx;
-                picMan.Zoom(s);
-                float w = (picMan.DisplaySize.Width - picMan.Image.Width * picMan.ScaleSize.Width) / 2;
-                float h = (picMan.DisplaySize.Height - picMan.Image.Height * picMan.ScaleSize.Height) / 2;
+                picMan.Zoom((float)(picMan.ScaleSize.Width / 1.25));
             }
             catch (Exception ex)
             {
@@ -799,12 +794,7 @@ namespace EasyView
         {
             try
             {
-                double sx = picMan.ScaleSize.Width * 1.25;
-                float s = (float)sx;
-                picMan.Zoom(s);
-
-                float w = (picMan.DisplaySize.Width - picMan.Image.Width * picMan.ScaleSize.Width) / 2;
-                float h = (picMan.DisplaySize.Height - picMan.Image.Height * picMan.ScaleSize.Height) / 2;
+                picMan.Zoom((float)(picMan.ScaleSize.Width * 1.25));
             }
             catch (Exception ex)
             {

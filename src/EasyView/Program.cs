@@ -28,13 +28,12 @@ namespace EasyView
             while (frmNew != null)
             {
                 Application.Run(frmNew);
-                int wi = System.GC.GetGeneration(frmNew);
-                System.GC.Collect(wi);
+                System.GC.Collect(System.GC.GetGeneration(frmNew));
                 frmNew = frmNext;
                 // Cleared so a stale value cannot start the same form again after the next form
                 // closes.
                 frmNext = null;
-            };
+            }
 
         }
     }

@@ -305,9 +305,8 @@ namespace EasyView
                 // Each field name of T becomes a son field set to "". The son therefore starts
                 // with exactly the keys the other methods read, such as FILE_NAME, POST_NO and
                 // CHALK_FLAG, if T declares them.
-                T obj = new T();
                 //获取  对象的类型
-                Type t = obj.GetType();
+                Type t = typeof(T);
 
                 //Get   所有类型成员的  字段信息
                 foreach (FieldInfo p in t.GetFields())

@@ -307,7 +307,7 @@ namespace EasyView
         {
             // Two query modes: without a reviewer, date, district and branch are all required and
             // the key is "date/district/branch[/teller]"; with a reviewer every field is optional.
-            DataSet wDs = new DataSet();
+            DataSet wDs;
             if (txtReviewer.Text == "")
             {
                 if (this.txtDate.Text == "")

@@ -62,14 +62,6 @@ namespace PVLibs
             get { return m_ScaleSize; }
         }
 
-        /// <summary>
-        /// The area the image is painted in.
-        /// </summary>
-        public Size DisplaySize
-        {
-            get { return this.ClientSize; }
-        }
-
         public void Zoom(float scale)
         {
             m_ScaleSize = new SizeF(scale, scale);
@@ -85,7 +77,7 @@ namespace PVLibs
             }
             float w = m_Image.Width * m_ScaleSize.Width;
             float h = m_Image.Height * m_ScaleSize.Height;
-            e.Graphics.DrawImage(m_Image, Math.Max(0, (DisplaySize.Width - w) / 2), Math.Max(0, (DisplaySize.Height - h) / 2), w, h);
+            e.Graphics.DrawImage(m_Image, Math.Max(0, (ClientSize.Width - w) / 2), Math.Max(0, (ClientSize.Height - h) / 2), w, h);
         }
 
         protected override void Dispose(bool disposing)
