@@ -29,7 +29,6 @@ Public Class EasyPdmView
 
         If Not (ViewObj Is Nothing) Then
 
-            Me.S_ViewObject = New Object()
             Me.S_ViewObject = ViewObj
         End If
 
@@ -103,11 +102,9 @@ Public Class EasyPdmView
         Next i
         For i = 1 To RemarkList.Count
 
-            itm = Nothing
             itm = New ListViewItem()
             itm.Text = CStr(i)
 
-            subitm = Nothing
             subitm = New ListViewItem.ListViewSubItem
             subitm.Text = CType(RemarkList(i), String)
 
@@ -155,7 +152,7 @@ Public Class EasyPdmView
     Private Sub tbr_FileInfo_ButtonClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles tbr_FileInfo.ButtonClick
         ' The indices follow the AddRange order, so 0 is tbb_Lock and 1 is tbb_View; reordering
         ' the buttons changes the behaviour.
-        Select Case CInt(Me.tbr_FileInfo.Buttons.IndexOf(e.Button))
+        Select Case Me.tbr_FileInfo.Buttons.IndexOf(e.Button)
             Case 0
                 If S_IsHidePanel = False Then
                     Call HidePanel()

@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 
 Namespace EasyView
 Module mFenlevelMenu
-    Private Menu As Color
+    Private MenuColor As Color
     Private HighlightColor As Color
     Private MenuFont As New Font("Arial", 8)
     Private MenuItemHeight As Integer = 23
@@ -15,16 +15,16 @@ Module mFenlevelMenu
 
 
     Private ShadowColor As Color = Color.FromArgb(75, 0, 0, 0)
-    Private SideBarColor As Color = Lighten(Menu, 10)
-    Private SeparatorColor As Color = Darken(Menu, 75)
+    Private SideBarColor As Color = Lighten(MenuColor, 10)
+    Private SeparatorColor As Color = Darken(MenuColor, 75)
     Private SelectionBorderColor As Color = SystemColors.Highlight
     Private SelectionTextColor As Color = SystemColors.MenuText
-    Private DisableColor As Color = Darken(Menu, 75)
+    Private DisableColor As Color = Darken(MenuColor, 75)
 
 
     Private TextColor As Color = Color.Black
 
-    Public BackgroundColor As Color = Lighten(Menu, 100)
+    Public BackgroundColor As Color = Lighten(MenuColor, 100)
     Public SelectionLeftColor As Color = Color.FromArgb(75, SystemColors.Highlight.R, SystemColors.Highlight.G, SystemColors.Highlight.B)
     Public SelectionRightColor As Color = Color.FromArgb(75, SystemColors.Highlight.R, SystemColors.Highlight.G, SystemColors.Highlight.B)
     Public ShowSelectionBorder As Boolean = True
@@ -133,7 +133,6 @@ Module mFenlevelMenu
         e.ItemWidth = CInt(e.Graphics.MeasureString(GetText(M), MenuFont, 10000, sf).Width) + iWithShortCutWidth
 
         sf.Dispose()
-        sf = Nothing
 
     End Sub
 
@@ -219,7 +218,7 @@ Module mFenlevelMenu
             Next
         Next
 
-        Draw1PixelBorder = CType(ReturnImg, Image)
+        Draw1PixelBorder = ReturnImg
 
         origImg.Dispose()
 
@@ -256,7 +255,7 @@ Module mFenlevelMenu
             Next
         Next
 
-        CreateShadowedImage = CType(ReturnImg, Image)
+        CreateShadowedImage = ReturnImg
 
         OrigImg.Dispose()
 
@@ -314,7 +313,7 @@ Module mFenlevelMenu
             Next
         Next
 
-        CreateDisabledImage = CType(DisabledImg, Image)
+        CreateDisabledImage = DisabledImg
 
     End Function
 
@@ -334,7 +333,7 @@ Module mFenlevelMenu
             Next
         Next
 
-        CreateHazyImage = CType(ReturnImg, Image)
+        CreateHazyImage = ReturnImg
 
     End Function
 
@@ -345,7 +344,7 @@ Module mFenlevelMenu
             Dim Key As Keys = CType(M.Shortcut, Keys)
             ' The tab character separates the item text from the shortcut name so the shortcut
             ' lines up at the tab stop.
-            GetText &= Convert.ToChar(9) & TypeDescriptor.GetConverter(GetType(Keys)).ConvertToString(Key)
+            GetText &= ControlChars.Tab & TypeDescriptor.GetConverter(GetType(Keys)).ConvertToString(Key)
 
         End If
 
