@@ -460,8 +460,7 @@ namespace EasyView
         {
             try
             {
-                string[] wstr = strOri.Split(isoChar, 99);
-                return wstr;
+                return strOri.Split(isoChar, 99);
             }
             catch (Exception ex)
             {
@@ -638,8 +637,7 @@ namespace EasyView
                 XmlDocument xmlDom = new XmlDocument();
                 xmlDom.XmlResolver = null;
                 xmlDom.Load(strPath);
-                XmlNodeList Nodelist = xmlDom.GetElementsByTagName(NodeName);
-                return Nodelist;
+                return xmlDom.GetElementsByTagName(NodeName);
             }
             catch (Exception ex)
             {
@@ -658,8 +656,7 @@ namespace EasyView
         {
             try
             {
-                XmlNodeList Nodelist = xmlDom.GetElementsByTagName(NodeName);
-                return Nodelist;
+                return xmlDom.GetElementsByTagName(NodeName);
             }
             catch (Exception ex)
             {
@@ -680,8 +677,7 @@ namespace EasyView
             {
                 // Item(0) returns null when nothing matches, and a failed load throws in the
                 // caller's catch, so both cases give null.
-                XmlNode nd1 = xmlGetList(NodeName, strPath).Item(0);
-                return nd1;
+                return xmlGetList(NodeName, strPath).Item(0);
             }
             catch (Exception ex)
             {
@@ -700,8 +696,7 @@ namespace EasyView
         {
             try
             {
-                XmlNode nd1 = xmlGetList(NodeName, xmlDom).Item(0);
-                return nd1;
+                return xmlGetList(NodeName, xmlDom).Item(0);
             }
             catch (Exception ex)
             {
